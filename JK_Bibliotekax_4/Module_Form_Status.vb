@@ -8,14 +8,14 @@ Public Module Module_Form_Status
             Opisy = New RichTextBox With {.Dock = DockStyle.Fill, .ReadOnly = True}
             Okno.Controls.Add(Opisy)
         End If
-        Dim Kolory As New Dictionary(Of String, Color) From {{"#C", Color.Red}, {"#Z", Color.Green}, {"#P", Color.Orange}}
-        Opisy.SelectionStart = Opisy.TextLength
-        Opisy.SelectionColor = Color.Black
-        If Kolory.ContainsKey(Left(_Opis, 2)) Then
-            Opisy.SelectionColor = Kolory(Left(_Opis, 2))
-            _Opis = Mid(_Opis, 3)
-        End If
-        Opisy.AppendText(_Opis & vbCrLf)
         Okno.Show()
+        Dim Kolory As New Dictionary(Of String, Color) From {{"#C", Color.Red}, {"#Z", Color.Green}, {"#P", Color.Orange}}
+        Dim Kolor As Color = Color.Black
+        If Kolory.TryGetValue(Left(_Opis, 2), Kolor) Then _Opis = Mid(_Opis, 3)
+        Dim Poczatek As Integer = Opisy.TextLength
+        Opisy.AppendText(_Opis & vbCrLf)
+        Opisy.Select(Poczatek, _Opis.Length)
+        Opisy.SelectionColor = Kolor
+        Opisy.Select(Opisy.TextLength, 0)
     End Sub
 End Module

@@ -137,9 +137,10 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
                 JK_Progres_Ukryj(JK_Progress1)
                 JK_Komunikat(_Tlo.Czerwone, _Ikona_Alert, "Błąd", ex.Message, "", _Button_Ikona.OK, "", _Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", _Button_Ikona.Brak, Nothing)
             End Try
-            ' The progress window is hidden after each file, not only at the end.
+            ' The progress window is hidden after each file, and again at the end for when no file was chosen.
             JK_Progres_Ukryj(JK_Progress1)
         Next
+        JK_Progres_Ukryj(JK_Progress1)
     End Sub
 
     Public Sub OPT_Zapisz_ZapisyKB_Symfonia_KB_TXT(_form As Object)
