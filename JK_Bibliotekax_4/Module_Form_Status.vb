@@ -1,6 +1,7 @@
 Public Module Module_Form_Status
     Private Okno As Form
     Private Opisy As RichTextBox
+    Private ReadOnly Kolory As New Dictionary(Of String, Color) From {{"#C", Color.Red}, {"#Z", Color.Green}, {"#P", Color.Orange}}
     ''' <summary>Adds a line to the status window and shows it; "#C", "#Z" or "#P" colours it red, green or orange.</summary>
     Public Sub Form_Status_Dodaj_Opis(_Opis As String, ParamArray _Pozostale() As Object)
         If Okno Is Nothing OrElse Okno.IsDisposed Then
@@ -9,7 +10,6 @@ Public Module Module_Form_Status
             Okno.Controls.Add(Opisy)
         End If
         Okno.Show()
-        Dim Kolory As New Dictionary(Of String, Color) From {{"#C", Color.Red}, {"#Z", Color.Green}, {"#P", Color.Orange}}
         Dim Kolor As Color = Color.Black
         If Kolory.TryGetValue(Left(_Opis, 2), Kolor) Then _Opis = Mid(_Opis, 3)
         Dim Poczatek As Integer = Opisy.TextLength
