@@ -67,7 +67,7 @@ Public Module JK_Symfonia_KB_TXT
         BrakDanych = False
         ' Collected entries are dropped so each load starts from an empty list.
         ed_ZapisyKB = Nothing
-        JK_Struktury.ZapisyKB.ZapisyKB = Nothing
+        JK_Struktury.ZapisyKB.ZapisyKB = {}
         For Each Plik As String In PlikiDoImportu
             If _form.CheckBox1.Checked = False Then
                 _form.Button_Zapisz.Text = "Rozpocznij import (" & Mid(Plik, InStrRev(Plik, "\") + 1) & ")"
@@ -120,7 +120,8 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
                                 oo()
                             End If
                         Else
-                            oo()
+                            ' An indented line outside a block is skipped.
+                            I = I + 1
                         End If
                         My.Application.DoEvents()
                     Loop
@@ -223,7 +224,8 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
                             Try
                                 NowyZapis.DataDok = Zapis.DataDok
                             Catch ex As Exception
-                                oo()
+                                ' A date the ERP can't take stops the record, as below.
+                                Throw
                             End Try
                             NowyZapis.KwotaSys = CDec(Zapis.KwotaSys)
                             NowyZapis.Kwota = CDec(Zapis.Kwota)
@@ -231,17 +233,17 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
                             Module_LogowanieAutomatyczne.JK_OPT_Sesja.Save()
                             Form_Status_Dodaj_Opis("#ZDodano zapis KB (" & NowyZapis.NumerObcy & ") na kwotę: " & Zapis.KwotaSys, False, "", False, False)
                         Catch ex As Exception
-                            ' Failures from the document definition through Save end here, so the
-                            ' record is not saved and no status line is written.
-                            oo()
+                            ' Failures from the document definition through Save are passed on to
+                            ' the message below, and the record is not saved.
+                            Throw
                         End Try
                     Catch ex As Exception
                         ' A failed account or report lookup skips the record in the same way.
                         Wynik = 0
+                        Throw
                     End Try
                 Catch ex As Exception
-                    ' Only errors from creating the session or the entry object reach this
-                    ' message.
+                    ' Every error of a record reaches this message.
                     If Not IsNothing(ex.InnerException) Then
                         Form_Status_Dodaj_Opis("#CBłąd generowania zapisu!" & vbCrLf & "proponuję sprawdzić czy zakres dat jest poprawny i czy raport jest otwarty." & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.InnerException.Message, False, "", False, False)
                     Else
@@ -294,11 +296,10 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
         ' Trim throw.
         dd_RZDK.Kierunek = IIf(Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Kierunek")).Trim.ToUpper = "KW", -1, 1)   'Kierunek: Przychód =1    Rozchód =| -1 |
         dd_RZDK.DataDok = Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^DataDok")).Replace(" ", "")
-        ' Dots become commas before CDbl, which parses with the current culture, so a comma
-        ' decimal separator is expected: "123.45" becomes 123.45. The sign is dropped, and
-        ' direction comes from Kierunek alone.
-        dd_RZDK.Kwota = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Kwota")).Replace(".", ",")))
-        dd_RZDK.KwotaSys = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^KwotaSys")).Replace(".", ",")))
+        ' Dots become the current culture's decimal separator before CDbl, which parses with that
+        ' culture: "123.45" becomes 123.45. The sign is dropped, and direction comes from Kierunek alone.
+        dd_RZDK.Kwota = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Kwota")).Replace(".", My.Application.Culture.NumberFormat.NumberDecimalSeparator)))
+        dd_RZDK.KwotaSys = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^KwotaSys")).Replace(".", My.Application.Culture.NumberFormat.NumberDecimalSeparator)))
         dd_RZDK.Waluta = Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Waluta"))   'Waluta rozliczenia
         dd_RZDK.Termin = Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Termin")).Replace(" ", "")
         dd_RZDK.FormaPlatnosci = Oddaj_Mapowanie_Formy_Platnosci(Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^FormaPlatnosci")), "KASA", "Mapowanie form platności <Kasa^gotówka#Bank^przelew>", "Kasa^gotówka#Bank^przelew", False)
@@ -316,7 +317,7 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
             Dim dd_RZ As New JK_Struktury.ZapisyKB_Class.ZapisKB
             ' Here "MA" gives 1 and anything else gives -1.
             dd_RZ.Kierunek = IIf(Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Kierunek")).Trim.ToUpper = "MA", 1, -1)   'Kierunek: Przychód =1    Rozchód =| -1 |
-            dd_RZ.Kwota = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Kwota")).Replace(".", ",")))
+            dd_RZ.Kwota = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Kwota")).Replace(".", My.Application.Culture.NumberFormat.NumberDecimalSeparator)))
             ' Both amounts are the same here, and the currency is fixed to PLN below.
             dd_RZ.KwotaSys = dd_RZ.Kwota
             Dim pom_Konto As String = Symfonia_KB_TXT_rozpoznaj_Dane1(uu, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Konto"))
@@ -347,8 +348,7 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
         If IsNothing(Wersja_programu) Then Wersja_programu = Symfonia_KB_TXT_rozpoznaj_Dane1(uu, "wersjaWewn =")
         Wersja_szablonu = Symfonia_KB_TXT_rozpoznaj_Dane1(uu, "Wersja szablonu =")
         ' Only these two version pairs fill the map. For any other pair the warning is shown and
-        ' the map stays empty, so each later block in the file fails on its first lookup. The
-        ' document Kierunek and Konto keys exist only in the 2025/4 map.
+        ' the map stays empty, so each later block in the file fails on its first lookup.
         If Wersja_programu = "225" And Wersja_szablonu = "3.2" Then
             Symfonia_TXT_Mapowania.Add(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^KntID", "id =")
             Symfonia_TXT_Mapowania.Add(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Kod", "kod =")
@@ -364,6 +364,8 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
             Symfonia_TXT_Mapowania.Add(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Opis", "opis =")
             Symfonia_TXT_Mapowania.Add(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^DataDok", "data =")
             Symfonia_TXT_Mapowania.Add(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Kwota", "kwota =")
+            Symfonia_TXT_Mapowania.Add(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Kierunek", "strona =")
+            Symfonia_TXT_Mapowania.Add(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Konto", "konto =")
             '---
             Symfonia_TXT_Mapowania.Add(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^NumerObcy", "kod =")
             Symfonia_TXT_Mapowania.Add(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Kierunek", "typdk =")

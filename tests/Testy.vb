@@ -47,6 +47,11 @@ Public Class Testy
         Return Z_oknami(Sub() Wczytaj_Plik_Symfonia_KB_TXT(_Form))
     End Function
 
+    ''' <summary>The status window's text.</summary>
+    Private Function Status() As String
+        Return Application.OpenForms.Cast(Of Form).Single(Function(f) f.Text = "Status").Controls(0).Text
+    End Function
+
     Private Function Folder(_Tekst As String) As String
         Folder = IO.Path.Combine(IO.Path.GetTempPath, IO.Path.GetRandomFileName)
         IO.Directory.CreateDirectory(Folder)
@@ -70,14 +75,26 @@ Public Class Testy
     <Fact>
     Public Sub Wczytanie_wybiera_klucze_wedlug_wersji_i_pomija_bloki()
         Using Forma As New Form1
-            ' 225/3.2, given as wersjaWewn, has keys of its own; a payment form with no pair takes the default's.
-            Wczytaj(Forma, Folder("INFO{
+            ' 225/3.2, given as wersjaWewn, has keys of its own, for Dokument blocks too; a payment form with no
+            ' pair takes the default's. An indented first line is skipped, and dots stay decimal under en-US.
+            Dim Kultura = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Wczytaj(Forma, Folder(vbTab & "
+INFO{
 	wersjaWewn =225
 	Wersja szablonu =3.2
 }
 Kontrahent{
 	id =7
 	kod =DELTA
+}
+Dokument{
+	Zapis{
+		strona =WN
+		kwota =1.50
+		konto =2020K7
+		data =2025-12-05
+	}
 }
 Z oddziału. Dok. pieniężny{
 	typdk =KW
@@ -89,7 +106,11 @@ Z oddziału. Dok. pieniężny{
 	khid =7
 }
 "))
-            Dim Zapis = JK_Struktury.ZapisyKB.ZapisyKB.Single
+            Threading.Thread.CurrentThread.CurrentCulture = Kultura
+            Dim Zapisy = JK_Struktury.ZapisyKB.ZapisyKB
+            Assert.Equal({1.5, -1.0}, {Zapisy(0).Kwota, Zapisy(0).Kierunek})
+            Assert.Equal("DELTA", Zapisy(0).Podmiot.Kod)
+            Dim Zapis = Zapisy(1)
             Assert.Equal({10.0, 43.0, -1.0}, {Zapis.Kwota, Zapis.KwotaSys, Zapis.Kierunek})
             Assert.Equal({"DELTA", "gotówka"}, {Zapis.Podmiot.Kod, Zapis.FormaPlatnosci})
             ' A contractor with a negative id is skipped, and Dokument blocks only with their box ticked.
@@ -108,7 +129,7 @@ Z oddziału. Dok. pieniężny{
             Assert.Null(JK_Struktury.ZapisyKB.ZapisyKB.Single.Podmiot.Kod)
             ' Another version warns, and its blocks are not read.
             Assert.Equal(2, Wczytaj(Forma, Folder(INFO_2025_4.Replace("2025", "2024") & Dok_Pieniezny)))
-            Assert.Null(JK_Struktury.ZapisyKB.ZapisyKB)
+            Assert.Empty(JK_Struktury.ZapisyKB.ZapisyKB)
         End Using
     End Sub
 
@@ -131,7 +152,7 @@ Z oddziału. Dok. pieniężny{
     End Sub
 
     <Fact>
-    Public Sub Import_konczy_na_limicie_demo_i_pomija_to_czego_ERP_nie_ma()
+    Public Sub Import_konczy_na_limicie_demo_i_mowi_o_tym_czego_ERP_nie_ma()
         Using Forma As New Form1
             Forma.Show()
             Wczytaj(Forma, Folder(INFO_2025_4 & String.Concat(Enumerable.Repeat(Dok_Pieniezny, 12))))
@@ -140,14 +161,28 @@ Z oddziału. Dok. pieniężny{
             Raporty.Rows(0)("BRp_BRpID") = 99
             OPT_Zapisz_ZapisyKB_Symfonia_KB_TXT(Forma)
             Assert.Equal(Przed, IO.File.ReadAllLines(Firma).Length)
+            Assert.Contains("cdn.RaportyKB: BRp_BRpID = 99", Status())
             Raporty.Rows(0)("BRp_BRpID") = 1
             OPT_Zapisz_ZapisyKB_Symfonia_KB_TXT(Forma)
             Assert.Equal(Przed + 10, IO.File.ReadAllLines(Firma).Length)
+            ' A record is not written in a company without the KW definition, and each record lost is told of.
+            Dim Bez_KW As String = Firma.Replace("DEMO", "BEZ_KW")
+            IO.File.WriteAllLines(Bez_KW, IO.File.ReadAllLines(Firma).Where(Function(Wiersz) Not Wiersz.Contains("DDf_Symbol=KW")))
+            Dim Przed_Bez_KW As Integer = IO.File.ReadAllLines(Bez_KW).Length
+            Rejestr_Zapisz("Firma", "BEZ_KW")
+            OPT_Zapisz_ZapisyKB_Symfonia_KB_TXT(Forma)
+            Rejestr_Zapisz("Firma", "DEMO")
+            Assert.Equal(Przed_Bez_KW, IO.File.ReadAllLines(Bez_KW).Length)
+            Assert.Contains("CDN.DefinicjeDokumentow: DDf_Symbol = 'KW'", Status())
             ' A company with no data can't be logged into: a message, and nothing is written.
             Rejestr_Zapisz("Firma", "BRAK")
             Dim Okna As Integer = Z_oknami(Sub() OPT_Zapisz_ZapisyKB_Symfonia_KB_TXT(Forma))
             Rejestr_Zapisz("Firma", "DEMO")
             Assert.Equal(1, Okna)
+            Assert.Equal(Przed + 10, IO.File.ReadAllLines(Firma).Length)
+            ' A read that gave no entries imports nothing.
+            Wczytaj(Forma, Folder(INFO_2025_4))
+            OPT_Zapisz_ZapisyKB_Symfonia_KB_TXT(Forma)
             Assert.Equal(Przed + 10, IO.File.ReadAllLines(Firma).Length)
         End Using
     End Sub
