@@ -24,16 +24,12 @@ Public Module JK_Symfonia_KB_TXT
     ''' </summary>
     Public Sub Wczytaj_Plik_Symfonia_KB_TXT(_form As Object)
         Symfonia_TXT_Mapowania.Clear()
-        Dim BrakDanych As Boolean
         Dim OpenFileDialog1 As New OpenFileDialog
         Dim FolderBrowserDialog1 As New FolderBrowserDialog
         Dim JK_Progress1 As New JK_Progress()
         JK_Progres_Pokaz_Center_Form(_form, JK_Progress1)
-        Dim ed_Podmioty As New JK_Struktury.Podmioty_Class
-        Dim ed_ZapisyKB As New JK_Struktury.ZapisyKB_Class
         _form.Button_Zapisz.Enabled = False
         _form.Button_Zapisz.Text = "Rozpocznij import"
-        _form.Button_Zapisz.Enabled = False
 
         Dim PlikiDoImportu() As String = {}
         Dim Odczytaj_sciezke_z_rejestru As String
@@ -64,9 +60,7 @@ Public Module JK_Symfonia_KB_TXT
         End If
         _form.Refresh()
 
-        BrakDanych = False
         ' Collected entries are dropped so each load starts from an empty list.
-        ed_ZapisyKB = Nothing
         JK_Struktury.ZapisyKB.ZapisyKB = {}
         For Each Plik As String In PlikiDoImportu
             If _form.CheckBox1.Checked = False Then
@@ -159,12 +153,10 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
     ''' </summary>
     Private Sub JK_Symfonia_KB_TXT_Dodaj_ZapisKB(_Bra_Akronim As String, _BRp_BRpID As Integer)
         Dim Licznik As Integer
-        Dim Numerator As Object
         Dim NowyZapis As OP_KASBOLib.ZapisKB
         Dim ZapisyKB_OPT As Object
         Dim Rachunek As OP_KASBOLib.Rachunek
-        Dim DefinicjaDok, pom_KntID, pom_Kod, pom_Nip As Object
-        Dim Wynik As Object
+        Dim DefinicjaDok As Object
         If JK_Struktury.ZapisyKB.ZapisyKB.Length > 0 Then
             Form_Status_Dodaj_Opis(IIf(Module_JK_Licencja._Czy_Wersja_Demo, "#C", "") & "Liczba zapisów do przeniesienia: " & JK_Struktury.ZapisyKB.ZapisyKB.Length & IIf(Module_JK_Licencja._Czy_Wersja_Demo, " - wersja DEMO przenosi max 10 zapisów.", ""), False, "", False, False)
             Licznik = 0
@@ -182,7 +174,6 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
                     Module_LogowanieAutomatyczne.JK_OPT_Sesja = Module_LogowanieAutomatyczne.JK_OPT_Login.CreateSession
                     ZapisyKB_OPT = Module_LogowanieAutomatyczne.JK_OPT_Sesja.CreateObject("CDN.ZapisyKB")
                     NowyZapis = ZapisyKB_OPT.AddNew
-                    Numerator = NowyZapis.Numerator
                     Try
                         ' Quotes are doubled so a quote in the acronym stays part of the filter
                         ' value.
@@ -196,9 +187,6 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
                             NowyZapis.NumerObcy = Zapis.NumerObcy
                             NowyZapis.PodTypZrodla = Zapis.Podmiot.PodmiotTyp
                             Try
-                                pom_KntID = Zapis.Podmiot.KntID
-                                pom_Nip = Zapis.Podmiot.Nip
-                                pom_Kod = Zapis.Podmiot.Kod
                                 ' The NIP is matched after JK_NIP_usun_znaki. A failed lookup
                                 ' falls through to the !NIEOKREŚLONY! contractor below.
                                 NowyZapis.Podmiot = Module_LogowanieAutomatyczne.JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").item(" Knt_NIPe = '" & Replace(JK_NIP.JK_NIP_usun_znaki(Zapis.Podmiot.Nip), "'", "''") & "' ")
@@ -239,7 +227,6 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
                         End Try
                     Catch ex As Exception
                         ' A failed account or report lookup skips the record in the same way.
-                        Wynik = 0
                         Throw
                     End Try
                 Catch ex As Exception

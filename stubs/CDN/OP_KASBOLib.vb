@@ -8,7 +8,6 @@ Namespace OP_KASBOLib
     End Class
 
     Public Class ZapisKB
-        Public Numerator As Object
         Public Rachunek As Rachunek
         Public RaportKB, DefinicjaDokumentu, Podmiot, Kategoria As CDNBase.Rekord
         Public NumerObcy, Nazwa1, Nazwa2, Nazwa3, Opis As String
