@@ -209,12 +209,8 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
                             End Try
                             ' Concatenating "" turns Nothing into an empty string.
                             NowyZapis.Opis = Zapis.Opis & ""
-                            Try
-                                NowyZapis.DataDok = Zapis.DataDok
-                            Catch ex As Exception
-                                ' A date the ERP can't take stops the record, as below.
-                                Throw
-                            End Try
+                            ' A date the ERP can't take stops the record, as below.
+                            NowyZapis.DataDok = Zapis.DataDok
                             NowyZapis.KwotaSys = CDec(Zapis.KwotaSys)
                             NowyZapis.Kwota = CDec(Zapis.Kwota)
                             NowyZapis.Kierunek = Zapis.Kierunek
