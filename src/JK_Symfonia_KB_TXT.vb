@@ -253,15 +253,15 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
         Dim p As New JK_Struktury.Podmiot
         ' Every lookup here throws KeyNotFoundException unless an INFO block with a known version
         ' came earlier in the file, because the map is filled only there.
-        p.KntID = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^KntID"))
-        p.Kod = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Kod"))
-        p.Nazwa_rozbij_na_123(Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Nazwa_rozbij_na_123")))
-        p.Adres.Miasto = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.Miasto"))
-        p.Adres.Ulica = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.Ulica"))
-        p.Adres.NrDomu = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.NrDomu"))
-        p.Adres.NrLokalu = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.NrLokalu"))
-        p.Adres.KodPocztowy = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.KodPocztowy"))
-        p.NIP_rozbij_na_NIP_i_kraj(Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^NIP_rozbij_na_NIP_i_kraj")))
+        p.KntID = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^KntID"))
+        p.Kod = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Kod"))
+        p.Nazwa_rozbij_na_123(Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Nazwa_rozbij_na_123")))
+        p.Adres.Miasto = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.Miasto"))
+        p.Adres.Ulica = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.Ulica"))
+        p.Adres.NrDomu = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.NrDomu"))
+        p.Adres.NrLokalu = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.NrLokalu"))
+        p.Adres.KodPocztowy = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^Adres.KodPocztowy"))
+        p.NIP_rozbij_na_NIP_i_kraj(Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Kontrahent^NIP_rozbij_na_NIP_i_kraj")))
         '---------
         JK_Struktury.Podmioty.AddNew(p)
     End Sub
@@ -271,21 +271,21 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
     Private Sub Symfonia_KB_TXT_rozpoznaj_Dane_Dok_Pieniezny(_Tekst As String)
         'W przypadku dokumentu pieniężnego    !!!!>Z oddziału. Dok. pieniężny{<!!!!
         Dim dd_RZDK As New JK_Struktury.ZapisyKB_Class.ZapisKB
-        dd_RZDK.NumerObcy = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^NumerObcy"))
+        dd_RZDK.NumerObcy = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^NumerObcy"))
         ' Only "KW" gives -1. Any other text, including an empty one, gives 1. A missing key makes
         ' Trim throw.
-        dd_RZDK.Kierunek = IIf(Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Kierunek")).Trim.ToUpper = "KW", -1, 1)   'Kierunek: Przychód =1    Rozchód =| -1 |
-        dd_RZDK.DataDok = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^DataDok")).Replace(" ", "")
+        dd_RZDK.Kierunek = IIf(Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Kierunek")).Trim.ToUpper = "KW", -1, 1)   'Kierunek: Przychód =1    Rozchód =| -1 |
+        dd_RZDK.DataDok = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^DataDok")).Replace(" ", "")
         ' Dots become the current culture's decimal separator before CDbl, which parses with that
         ' culture: "123.45" becomes 123.45. The sign is dropped, and direction comes from Kierunek alone.
-        dd_RZDK.Kwota = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Kwota")).Replace(".", My.Application.Culture.NumberFormat.NumberDecimalSeparator)))
-        dd_RZDK.KwotaSys = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^KwotaSys")).Replace(".", My.Application.Culture.NumberFormat.NumberDecimalSeparator)))
-        dd_RZDK.Waluta = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Waluta"))   'Waluta rozliczenia
-        dd_RZDK.Termin = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Termin")).Replace(" ", "")
-        dd_RZDK.FormaPlatnosci = Oddaj_Mapowanie_Formy_Platnosci(Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^FormaPlatnosci")), "KASA", "Mapowanie form platności <Kasa^gotówka#Bank^przelew>", "Kasa^gotówka#Bank^przelew", False)
+        dd_RZDK.Kwota = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Kwota")).Replace(".", My.Application.Culture.NumberFormat.NumberDecimalSeparator)))
+        dd_RZDK.KwotaSys = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^KwotaSys")).Replace(".", My.Application.Culture.NumberFormat.NumberDecimalSeparator)))
+        dd_RZDK.Waluta = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Waluta"))   'Waluta rozliczenia
+        dd_RZDK.Termin = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Termin")).Replace(" ", "")
+        dd_RZDK.FormaPlatnosci = Oddaj_Mapowanie_Formy_Platnosci(Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^FormaPlatnosci")), "KASA", "Mapowanie form platności <Kasa^gotówka#Bank^przelew>", "Kasa^gotówka#Bank^przelew", False)
         ' The contractor is resolved at read time from the khid value, against whatever
         ' contractors have been read by then.
-        dd_RZDK.Podmiot = JK_Struktury.Podmioty.OddajPodmiot(Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Podmiot")))
+        dd_RZDK.Podmiot = JK_Struktury.Podmioty.OddajPodmiot(Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dok_Pieniezny^Podmiot")))
         JK_Struktury.ZapisyKB.AddNew(dd_RZDK)
     End Sub
     Private Sub Symfonia_KB_TXT_rozpoznaj_Dane_Dokument(_Tekst As String)
@@ -295,19 +295,19 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
         While InStr(_Tekst, vbTab & "Zapis{") > 0
             Dim dd_RZ As New JK_Struktury.ZapisyKB_Class.ZapisKB
             ' Here "MA" gives 1 and anything else gives -1.
-            dd_RZ.Kierunek = IIf(Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Kierunek")).Trim.ToUpper = "MA", 1, -1)   'Kierunek: Przychód =1    Rozchód =| -1 |
-            dd_RZ.Kwota = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Kwota")).Replace(".", My.Application.Culture.NumberFormat.NumberDecimalSeparator)))
+            dd_RZ.Kierunek = IIf(Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Kierunek")).Trim.ToUpper = "MA", 1, -1)   'Kierunek: Przychód =1    Rozchód =| -1 |
+            dd_RZ.Kwota = Math.Abs(CDbl(Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Kwota")).Replace(".", My.Application.Culture.NumberFormat.NumberDecimalSeparator)))
             ' Both amounts are the same here, and the currency is fixed to PLN below.
             dd_RZ.KwotaSys = dd_RZ.Kwota
-            Dim pom_Konto As String = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Konto"))
+            Dim pom_Konto As String = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Konto"))
             ' An account whose fifth character is "K" carries a contractor id after it. For
             ' example, "2020K123" looks up "123".
             If Len(pom_Konto) >= 5 AndAlso Mid(pom_Konto, 5, 1) = "K" Then
                 dd_RZ.Podmiot = JK_Struktury.Podmioty.OddajPodmiot(Mid(pom_Konto, 6))
             End If
-            dd_RZ.Opis = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Opis"))
-            dd_RZ.NumerObcy = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^NumerObcy"))
-            dd_RZ.DataDok = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^DataDok")).Replace(" ", "")
+            dd_RZ.Opis = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^Opis"))
+            dd_RZ.NumerObcy = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^NumerObcy"))
+            dd_RZ.DataDok = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, Symfonia_TXT_Mapowania(Wersja_programu & "_" & Wersja_szablonu & "^Dane_Dokument^DataDok")).Replace(" ", "")
             dd_RZ.FormaPlatnosci = Oddaj_Mapowanie_Formy_Platnosci("KASA", "KASA", "Mapowanie form platności <Kasa^gotówka#Bank^przelew>", "Kasa^gotówka#Bank^przelew", False)
             dd_RZ.Waluta = "PLN"
             dd_RZ.Podmiot.KntID = 1
@@ -319,11 +319,11 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
         ' Each INFO block resets the map, so a file's mapping comes from its own INFO block.
         Symfonia_TXT_Mapowania.Clear()
         'Nazwa programu
-        Nazwa_programu = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, "Nazwa programu =")
-        Wersja_programu = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, "Wersja_programu =")
+        Nazwa_programu = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, "Nazwa programu =")
+        Wersja_programu = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, "Wersja_programu =")
         ' This check relies on the reader returning Nothing when the key is absent.
-        If IsNothing(Wersja_programu) Then Wersja_programu = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, "wersjaWewn =")
-        Wersja_szablonu = Symfonia_KB_TXT_rozpoznaj_Dane1(_Tekst, "Wersja szablonu =")
+        If IsNothing(Wersja_programu) Then Wersja_programu = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, "wersjaWewn =")
+        Wersja_szablonu = Symfonia_KB_TXT_rozpoznaj_Wartosc(_Tekst, "Wersja szablonu =")
         ' Only these two version pairs fill the map. For any other pair the warning is shown and
         ' the map stays empty, so each later block in the file fails on its first lookup.
         If Wersja_programu = "225" And Wersja_szablonu = "3.2" Then
@@ -387,16 +387,16 @@ ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(
     End Sub
 #End Region
     '-------
-    Private Function Symfonia_KB_TXT_rozpoznaj_Dane1(ByRef _Tekst1 As String, _szukane As String) As String
+    Private Function Symfonia_KB_TXT_rozpoznaj_Wartosc(ByRef _Tekst As String, _szukane As String) As String
         Try
-            If InStr(_Tekst1, vbTab & _szukane) > 0 Then
+            If InStr(_Tekst, vbTab & _szukane) > 0 Then
                 'ODCZYTYWANIE DANYCH
-                _Tekst1 = Mid(_Tekst1, InStr(_Tekst1, vbTab & _szukane) + (vbTab & _szukane).Length)
+                _Tekst = Mid(_Tekst, InStr(_Tekst, vbTab & _szukane) + (vbTab & _szukane).Length)
                 ' The value runs up to and including the first CR and is then trimmed, so a key
                 ' followed by ABC, CR and LF yields "ABC". Blocks built by the reader always end
                 ' with vbCrLf, so a CR follows every value.
-                Symfonia_KB_TXT_rozpoznaj_Dane1 = Mid(_Tekst1, 1, InStr(_Tekst1, vbCr)).Trim
-                _Tekst1 = Mid(_Tekst1, InStr(_Tekst1, vbCr))
+                Symfonia_KB_TXT_rozpoznaj_Wartosc = Mid(_Tekst, 1, InStr(_Tekst, vbCr)).Trim
+                _Tekst = Mid(_Tekst, InStr(_Tekst, vbCr))
             Else
                 oo()
             End If
