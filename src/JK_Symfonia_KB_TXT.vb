@@ -70,12 +70,12 @@ Public Module JK_Symfonia_KB_TXT
                 Dim file As System.IO.StreamReader
                 ' Encoding.Default is the system ANSI code page.
                 file = My.Computer.FileSystem.OpenTextFileReader(Plik, System.Text.Encoding.Default)
-                Dim commandLine As String = file.ReadToEnd
+                Dim Tresc_pliku As String = file.ReadToEnd
                 Try
                     My.Application.DoEvents()
                     ' Converting vbCrLf to Char keeps only CR, so every piece after the first
                     ' starts with LF. That is why lines are stripped of vbLf before being kept.
-                    Dim lLines() As String = commandLine.Split(CType(vbCrLf, Char))
+                    Dim lLines() As String = Tresc_pliku.Split(CType(vbCrLf, Char))
                     Dim I As Int32 = 0
                     'W Tekst - przechowuje aktualnie wczytywane dane
                     Do While I < lLines.Length - 1
@@ -84,10 +84,11 @@ Public Module JK_Symfonia_KB_TXT
                         If Mid(lLines(I), 1, 1) <> vbTab Then
                             Tekst = Tekst & lLines(I).Replace(vbLf, "") & vbCrLf
                             I = I + 1
-ooo_2:                      If I <= lLines.Length - 1 And Mid(lLines(I).Replace(vbLf, ""), 1, 1) = vbTab Then
+Nastepna_linia_wcieta:
+                            If I <= lLines.Length - 1 And Mid(lLines(I).Replace(vbLf, ""), 1, 1) = vbTab Then
                                 Tekst = Tekst & lLines(I).Replace(vbLf, "") & vbCrLf
                                 I = I + 1
-                                GoTo ooo_2
+                                GoTo Nastepna_linia_wcieta
                             End If
                             My.Application.DoEvents()
                             ' The first line after the indented run is also taken into the block.
